@@ -44,9 +44,9 @@ Public Class Form1
             lblConnectionStatus.Text = "Conectted to database."
 
         Catch ex As Exception
-            lblConnectionStatus.Text = "Connection fails."
-
             CleanConnection()
+
+            lblConnectionStatus.Text = "Connection fails."
         End Try
 
     End Sub
