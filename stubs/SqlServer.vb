@@ -208,29 +208,17 @@ Public Module SqlServer
             i += 8
 
             If iMaxLength = &HFFFF Then
-                ' PLP: total length (all ones for NULL), then chunks up to one of length 0.
-                Dim osb As StringBuilder = Nothing
-
-                If BitConverter.ToInt64(abRequest, i) <> -1 Then
-                    osb = New StringBuilder
-                End If
-
+                ' PLP: total length, then chunks up to one of length 0.
+                Dim osb As New StringBuilder
                 i += 8
 
-                While IsNothing(osb) = False AndAlso BitConverter.ToInt32(abRequest, i) > 0
+                While BitConverter.ToInt32(abRequest, i) > 0
                     osb.Append(Encoding.Unicode.GetString(abRequest, i + 4, BitConverter.ToInt32(abRequest, i)))
                     i += 4 + BitConverter.ToInt32(abRequest, i)
                 End While
 
-                If IsNothing(osb) = False Then
-                    lsValues.Add(osb.ToString)
-                    i += 4
-                Else
-                    lsValues.Add(Nothing)
-                End If
-            ElseIf BitConverter.ToUInt16(abRequest, i) = &HFFFF Then
-                lsValues.Add(Nothing)
-                i += 2
+                lsValues.Add(osb.ToString)
+                i += 4
             Else
                 lsValues.Add(Encoding.Unicode.GetString(abRequest, i + 2, BitConverter.ToUInt16(abRequest, i)))
                 i += 2 + BitConverter.ToUInt16(abRequest, i)
