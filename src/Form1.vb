@@ -22,20 +22,21 @@ Public Class Form1
 
         Try
 
-            Dim constring As String = "Data source={0};Initial catalog={1};"
+            Dim ocsb As New SqlConnectionStringBuilder
 
-            constring = String.Format(constring, txtServer.Text, txtDataBase.Text)
+            ocsb.DataSource = txtServer.Text
+            ocsb.InitialCatalog = txtDataBase.Text
 
             If chkIntegrated.Checked = True Then
-                constring = constring & "Integrated Security=true;"
+                ocsb.IntegratedSecurity = True
             Else
-                constring = constring & "User Id={0};Pwd={1};"
-                constring = String.Format(constring, txtUser.Text, txtPassword.Text)
+                ocsb.UserID = txtUser.Text
+                ocsb.Password = txtPassword.Text
             End If
 
-            constring = constring & "Application Name=RALTAVIO;"
+            ocsb.ApplicationName = "RALTAVIO"
 
-            ocon = New SqlConnection(constring)
+            ocon = New SqlConnection(ocsb.ConnectionString)
 
             If ocon.State <> ConnectionState.Open Then
                 ocon.Open()
@@ -100,7 +101,7 @@ Public Class Form1
             odt = Nothing
 
         Catch ex As Exception
-
+            MessageBox.Show("Filter fails: " & ex.Message, "RALTAVIO WSS 3 Files Restorer", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
         Finally
             If IsNothing(ocmd) = False Then
                 ocmd.Dispose()
@@ -152,6 +153,7 @@ Public Class Form1
 
         Dim ocmd As SqlCommand = Nothing
         Dim ofs As FileStream = Nothing
+        Dim bRestored As Boolean = False
 
         Try
 
@@ -207,6 +209,7 @@ Public Class Form1
                             ofs.Write(DirectCast(odrStringContent("Content"), Byte()), 0, Convert.ToInt32(odrStringContent("Size").ToString))
                             ofs.Flush()
                             ofs.Close()
+                            bRestored = True
                         End While
 
                         odrStringContent.Close()
@@ -216,16 +219,24 @@ Public Class Form1
 
             End If
 
-            MessageBox.Show("Restoration process sucessful!!!", "RALTAVIO WSS 3 Files Restorer", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
+            If bRestored = True Then
+                MessageBox.Show("Restoration process sucessful!!!", "RALTAVIO WSS 3 Files Restorer", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
+            End If
 
         Catch ex As Exception
-
+            MessageBox.Show("Restoration process fails: " & ex.Message, "RALTAVIO WSS 3 Files Restorer", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
         Finally
             If IsNothing(ocmd) = False Then
                 ocmd.Dispose()
             End If
 
             ocmd = Nothing
+
+            If IsNothing(ofs) = False Then
+                ofs.Dispose()
+            End If
+
+            ofs = Nothing
 
             CleanConnection()
         End Try

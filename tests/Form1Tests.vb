@@ -72,6 +72,7 @@ Public Class Form1Tests
 
         Dim frm As Form1 = NewForm("127.0.0.1,14331", "P@ssw0rd")
         Dim otimer As New Timer
+        Dim lsCaptions As New List(Of String)
 
         Try
             frm.txtNameFilter.Text = "report"
@@ -85,11 +86,12 @@ Public Class Form1Tests
 
             frm.fbdSelectDestination.SelectedPath = sFolder
 
-            ' The folder dialog, then the message box, are accepted as they open.
+            ' The folder dialog, then the message box, are accepted as they open, their captions kept.
             otimer.Interval = 300
             AddHandler otimer.Tick, Sub()
                                         For Each ofrm As Form In Application.OpenForms.Cast(Of Form).ToArray()
                                             If ofrm IsNot frm Then
+                                                lsCaptions.Add(ofrm.Text)
                                                 ofrm.AcceptButton.PerformClick()
                                             End If
                                         Next
@@ -101,6 +103,13 @@ Public Class Form1Tests
             Assert.Equal(2, Directory.GetFiles(sFolder).Length)
             Assert.Equal("Quarterly report 2007" & vbCrLf, File.ReadAllText(Path.Combine(sFolder, "report-2007.txt")))
             Assert.Equal("Quarterly report 2008" & vbCrLf & "Sales grew in every region." & vbCrLf, File.ReadAllText(Path.Combine(sFolder, "report-2008.txt")))
+
+            ' With a mistyped password the export's connection fails, and a message box must say so.
+            lsCaptions.Clear()
+            frm.txtPassword.Text = "wrong"
+            frm.cmdExports.PerformClick()
+
+            Assert.Contains("RALTAVIO WSS 3 Files Restorer", lsCaptions)
         Finally
             otimer.Dispose()
             frm.Close()
