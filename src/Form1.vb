@@ -180,20 +180,20 @@ Public Class Form1
 
                         ocmd.Parameters.AddWithValue("@Id", ors.Cells(0).Value.ToString)
 
-                        Dim odrStringContent As SqlDataReader = Nothing
+                        Dim odrStreamContent As SqlDataReader = Nothing
 
-                        odrStringContent = ocmd.ExecuteReader
+                        odrStreamContent = ocmd.ExecuteReader
 
                         ' Every matching stream row is written to the same LeafName path, so if
                         ' one Id returns several rows, the last one is kept.
-                        While odrStringContent.Read
+                        While odrStreamContent.Read
 
 
                             ' FileMode.CreateNew below throws if the file exists, so any existing
                             ' file with the same LeafName is deleted first and the export
                             ' overwrites it.
-                            If File.Exists(fbdSelectDestination.SelectedPath & "\" & odrStringContent("LeafName").ToString) = True Then
-                                File.Delete(fbdSelectDestination.SelectedPath & "\" & odrStringContent("LeafName").ToString)
+                            If File.Exists(fbdSelectDestination.SelectedPath & "\" & odrStreamContent("LeafName").ToString) = True Then
+                                File.Delete(fbdSelectDestination.SelectedPath & "\" & odrStreamContent("LeafName").ToString)
                             End If
 
                             If IsNothing(ofs) = False Then
@@ -201,19 +201,19 @@ Public Class Form1
                             End If
                             ofs = Nothing
 
-                            ofs = New FileStream(fbdSelectDestination.SelectedPath & "\" & odrStringContent("LeafName").ToString, FileMode.CreateNew)
+                            ofs = New FileStream(fbdSelectDestination.SelectedPath & "\" & odrStreamContent("LeafName").ToString, FileMode.CreateNew)
 
                             ' Only the first Size bytes of Content are written. A Size larger than
                             ' the array makes Write throw, which lands in the Catch and ends the
                             ' export loop.
-                            ofs.Write(DirectCast(odrStringContent("Content"), Byte()), 0, Convert.ToInt32(odrStringContent("Size").ToString))
+                            ofs.Write(DirectCast(odrStreamContent("Content"), Byte()), 0, Convert.ToInt32(odrStreamContent("Size").ToString))
                             ofs.Flush()
                             ofs.Close()
                             bRestored = True
                         End While
 
-                        odrStringContent.Close()
-                        odrStringContent = Nothing
+                        odrStreamContent.Close()
+                        odrStreamContent = Nothing
                     End If
                 Next
 
